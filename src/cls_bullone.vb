@@ -127,13 +127,15 @@ Public Class cls_bullone
     ''' thickness are picked from the fitted t1 and t2, then strengths are computed, and only then
     ''' are they passed on.
     ''' </summary>
-    Public Sub New(ByVal d_ As Single, ByVal lh_ As Single, ByVal dh_ As Single, ByVal collegati_ As Comuni.tipoCollegati, ByVal tIN1_ As Single, ByVal tIN2_ As Single, ByVal nf_ As Single, ByVal nc_ As Single, ByVal df_ As Single, ByVal dc_ As Single, ByVal id As cls_GL.classe, ByVal idS As cls_S.classe, ByVal kmod_ As Single, ByVal a1_ As Single, ByVal a2_ As Single, ByVal contr As tipoContrasto, ByVal sp As Single, Optional ByVal GM As Single = 1.5)
+    Public Sub New(ByVal d_ As Single, ByVal lh_ As Single, ByVal dh_ As Single, ByVal collegati_ As Comuni.tipoCollegati, ByVal tIN1_ As Single, ByVal tIN2_ As Single, ByVal nf_ As Single, ByVal nc_ As Single, ByVal df_ As Single, ByVal dc_ As Single, ByVal id As cls_GL.classe, ByVal idS As cls_S.classe, ByVal kmod_ As Single, ByVal a1_ As Single, ByVal a2_ As Single, ByVal contr As tipoContrasto, ByVal sp As Single, Optional ByVal GM As Single = 1.5, Optional ByVal idp As cls_pannello.tipo_pannello = cls_pannello.tipo_pannello.CompensatoTipo1, Optional ByVal rkpann As Single = 0, Optional ByVal drond_ As Single = 0)
 
         Legno = New cls_GL
         Legno.parametri_classe(id)
 
         Acciaio_bulloni = New cls_S
         Acciaio_bulloni.parametri_classe(idS)
+        Pannello = New cls_pannello(rkpann)
+        Pannello.parametri_classe(idp)
 
         gammaMlegno = GM        'fattore parziale per il legno
         d = d_                  'Diametro del connettore
@@ -152,9 +154,12 @@ Public Class cls_bullone
         dc = dc_                'Distanza tra le colonne
         a1 = a1_                'Angolo formato tra la direzione della fibratura e la direzione della forza
         a2 = a2_                'Angolo formato tra la direzione della fibratura e la direzione della forza
+        a1DEG = a1_ * 180 / Math.PI
+        a2DEG = a2_ * 180 / Math.PI
 
         contrasto = contr       'Tipo di piastra in acciaio
         spPia = sp              'Spessore della piastra
+        drond = drond_          'Diametro della rondella
 
         Select Case collegati
             Case Comuni.tipoCollegati.AcciaioLegno

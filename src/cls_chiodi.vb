@@ -147,7 +147,7 @@ Public Class cls_chiodi
     ''' calculation itself and may show modal message boxes. If any check fails, Calcola_resistenze
     ''' is skipped, Fvrk stays Nothing and all design resistances keep their default of zero.
     ''' </summary>
-    Public Sub New(ByVal d_ As Single, lh_ As Single, dh_ As Single, ByVal collegati_ As tipoCollegati, tIN1_ As Single, tIN2_ As Single, ByVal nf_ As Single, nc_ As Single, df_ As Single, dc_ As Single, ByVal id As cls_GL.classe, ByVal idS As cls_S.classe, ByVal idp As cls_pannello.tipo_pannello, ByVal rkpann As Single, flagPreforo_ As Boolean, flagSfalsatura_ As Boolean, flagEstrazione_ As Boolean, estrazione_ As Single, kmod_ As Single, a1_ As Single, a2_ As Single, Optional GM As Single = 1.5)
+    Public Sub New(ByVal d_ As Single, lh_ As Single, dh_ As Single, ByVal collegati_ As tipoCollegati, tIN1_ As Single, tIN2_ As Single, ByVal nf_ As Single, nc_ As Single, df_ As Single, dc_ As Single, ByVal id As cls_GL.classe, ByVal idS As cls_S.classe, ByVal idp As cls_pannello.tipo_pannello, ByVal rkpann As Single, flagPreforo_ As Boolean, flagSfalsatura_ As Boolean, flagEstrazione_ As Boolean, estrazione_ As Single, kmod_ As Single, a1_ As Single, a2_ As Single, Optional GM As Single = 1.5, Optional ferramenta_ As tipoFerramenta = tipoFerramenta.ChiodoLiscio)
         Legno = New cls_GL
         Legno.parametri_classe(id)
         Acciaio_chiodi = New cls_S
@@ -172,6 +172,9 @@ Public Class cls_chiodi
         dc = dc_
         a1 = a1_
         a2 = a2_
+        a1DEG = a1_ * 180 / PI
+        a2DEG = a2_ * 180 / PI
+        ferramenta = ferramenta_
         flagPreforo = flagPreforo_
         flagSfalsatura = flagSfalsatura_
         flagEstrazione = flagEstrazione_
@@ -397,9 +400,8 @@ Public Class cls_chiodi
         If flagEstrazione = True Then
             Faxrk = estrazione
         Else
-            ' ferramenta is not assigned by the constructor, so when this runs from New it still
-            ' holds its default, ChiodoLiscio. For any type other than the two nail types Faxrk
-            ' stays 0 unless flagEstrazione supplies it.
+            ' For any type other than the two nail types Faxrk stays 0 unless flagEstrazione
+            ' supplies it.
             Select Case ferramenta
                 Case tipoFerramenta.ChiodoAderenzaMigliorata
                     ' Withdrawal parameter 2e-5·rk², taken from the timber density because the

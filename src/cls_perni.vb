@@ -313,7 +313,9 @@ Public Class cls_perni
                    id As cls_GL.classe, idS As cls_S.classe, kmod_ As Single,
                    a1_ As Single, a2_ As Single,
                    Optional infissioneBarraIncollataPerpFibratura_ As Boolean = False,
-                   Optional GM As Single = 1.5)
+                   Optional GM As Single = 1.5,
+                   Optional idp As cls_pannello.tipo_pannello = cls_pannello.tipo_pannello.CompensatoTipo1,
+                   Optional rkpann As Single = 0)
         ferramenta = ferramenta_
         infissioneBarraIncollataPerpFibratura = infissioneBarraIncollataPerpFibratura_
 
@@ -321,6 +323,8 @@ Public Class cls_perni
         Legno.parametri_classe(id)
         Acciaio_perni = New cls_S
         Acciaio_perni.parametri_classe(idS)
+        Pannello = New cls_pannello(rkpann)
+        Pannello.parametri_classe(idp)
         gammaMlegno = GM
         d = d_
         ' lh, tIN1, tIN2 and the other Integer/Short fields receive Single arguments, which are
@@ -339,6 +343,8 @@ Public Class cls_perni
         dc = dc_
         a1 = a1_
         a2 = a2_
+        a1DEG = a1_ * 180 / Math.PI
+        a2DEG = a2_ * 180 / Math.PI
 
         Select Case collegati
             Case tipoCollegati.LegnoLegno
@@ -582,7 +588,7 @@ Public Class cls_perni
     ''' <param name="ang"></param>
     ''' <returns></returns>
     Public Function torna_distanze(ang As Single) As distanze_minime
-        Dim angDEG As Single
+        Dim angDEG As Single = ang * 180 / Math.PI
         Dim r As distanze_minime
         r.responso = True
         If angDEG < 0 Or angDEG > 360 Then

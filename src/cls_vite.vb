@@ -104,7 +104,7 @@ Public Class cls_vite
     Public contributo_trazione As Single
     Public aliquota_contributo As Single
     '
-    Sub New(d_ As Single, lh_ As Single, dh_ As Single, collegati_ As tipoCollegati, tIN1_ As Single, tIN2_ As Single, nf_ As Single, nc_ As Single, df_ As Single, dc_ As Single, id As cls_GL.classe, idS As cls_S.classe, flagPreforo_ As Boolean, flagSfalsatura_ As Boolean, flagEstrazione_ As Boolean, estrazione_ As Single, kmod_ As Single, a1_ As Single, a2_ As Single, Optional GM As Single = 1.5)
+    Sub New(d_ As Single, lh_ As Single, dh_ As Single, collegati_ As tipoCollegati, tIN1_ As Single, tIN2_ As Single, nf_ As Single, nc_ As Single, df_ As Single, dc_ As Single, id As cls_GL.classe, idS As cls_S.classe, flagPreforo_ As Boolean, flagSfalsatura_ As Boolean, flagEstrazione_ As Boolean, estrazione_ As Single, kmod_ As Single, a1_ As Single, a2_ As Single, Optional GM As Single = 1.5, Optional idp As cls_pannello.tipo_pannello = cls_pannello.tipo_pannello.CompensatoTipo1, Optional rkpann As Single = 0, Optional dNocciolo_ As Single = 0, Optional dFiletto_ As Single = 0, Optional lFiletto_ As Single = 0, Optional a3_ As Single = 0)
         ' Imposta legno, Ferra, i coefficienti e le res. caratteristiche
         Legno = New cls_GL
         ' The class parameters are loaded first because the Select below and calcola_vite read
@@ -112,6 +112,8 @@ Public Class cls_vite
         Legno.parametri_classe(id)
         Acciaio_viti = New cls_S
         Acciaio_viti.parametri_classe(idS)
+        Pannello = New cls_pannello(rkpann)
+        Pannello.parametri_classe(idp)
 
         gammaMlegno = GM
 
@@ -131,6 +133,12 @@ Public Class cls_vite
         dc = dc_
         a1 = a1_
         a2 = a2_
+        a1DEG = a1_ * 180 / Math.PI
+        a2DEG = a2_ * 180 / Math.PI
+        a3 = a3_
+        dNocciolo = dNocciolo_
+        dFiletto = dFiletto_
+        lFiletto = lFiletto_
         flagPreforo = flagPreforo_
         flagSfalsatura = flagSfalsatura_
         flagEstrazione = flagEstrazione_
@@ -180,12 +188,12 @@ Public Class cls_vite
                 Me.spessore_pannello = 0
 
             Case tipoCollegati.PannelloLegno
-                Me.Materiale_t1 = materiali.legno
-                Me.Materiale_t2 = materiali.pannello
-                Me.MassaVolumetrica_t1 = Legno.rk
-                Me.MassaVolumetrica_t2 = Pannello.rk
+                Me.Materiale_t1 = materiali.pannello
+                Me.Materiale_t2 = materiali.legno
+                Me.MassaVolumetrica_t1 = Pannello.rk
+                Me.MassaVolumetrica_t2 = Legno.rk
                 Me.spessore_acciaio = 0
-                Me.spessore_pannello = t2
+                Me.spessore_pannello = t1
 
             Case tipoCollegati.PannelloLegnoPannello
                 Me.Materiale_t1 = materiali.legno
