@@ -398,6 +398,7 @@ Public Class cls_bullone
         nef1 = na1.nef
         nef2 = na2.nef
         nef = Math.Min(nef1, nef2)
+        nefe = nf * nc
 
         ' torna_distanze reports an angle out of range through responso, and all its distances are
         ' then 0.

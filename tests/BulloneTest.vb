@@ -32,6 +32,9 @@ Public Class BulloneTest
         ' π(36² - 12²)/4·2.5·3
         Assert.InRange(b.Faxrk, 6785, 6786)
         Assert.True(b.Fvrd > 0)
+        ' a trazione lavorano tutti gli 8 bulloni
+        Assert.Equal(8 * b.Fad, b.FadTot, 1)
+        Assert.Equal(8 * b.Faxrk, b.Faktot, 1)
         ' senza diametro della rondella il calcolo si ferma
         b = Bullone(Comuni.tipoCollegati.LegnoLegno, 60, 0, cls_bullone.tipoContrasto.rondella, n)
         Assert.Equal(1, n)
