@@ -89,7 +89,7 @@ Module Resistenze
             Select Case ferramenta
                 Case Comuni.tipoFerramenta.Cambretta                '   CASO DI PIASTRE A SCALARE CAMBRETTE
                     ' Only staples read flagAngGraf. The 0.7 factor is applied to the minimum and
-                    ' not to the individual modes.
+                    ' to the group totals, not to the individual modes.
                     If flagAngGraf = True Then FattoreRiduttivo = 0.7
                     ' A staple resists with its two legs, so every mode and Faxrk is doubled.
                     .nSezioniResistenti = 2
@@ -310,7 +310,7 @@ Module Resistenze
             .FconnRd = .Fvrd * .nTagli
             ' FvrdtC is read at the index of the governing post-rope mode, so the group reduction
             ' follows the mode that sets FvarkMin.
-            .FvrdtotConn = .FvrdtC(IndiceRes) * .nTagli * kmod_ / gammaMlegno
+            .FvrdtotConn = .FvrdtC(IndiceRes) * FattoreRiduttivo * .nTagli * kmod_ / gammaMlegno
             .Fvrdtot = .FvrdtotConn * nc * nf
             .Fad = Faxrk * kmod_ / gammaMlegno
             ' Axial totals use nefe, while the shear total uses nc·nf.

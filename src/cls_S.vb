@@ -119,7 +119,7 @@ Public Class cls_S
 
                 indice_classe_ = classe.Classe66
                 fuk = 600
-                fyk = 480
+                fyk = 360
 
                 materiale = "Acciaio classe 6.6"
                 testo_id = "Acciaio classe 6.6"

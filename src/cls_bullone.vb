@@ -474,8 +474,8 @@ Public Class cls_bullone
         Dim ang_grd As Single = ang * 180 / Math.PI
         If ang_grd < 0 Or ang_grd > 360 Then torna_distanze.responso = False : Exit Function
         torna_distanze.responso = True
-        ' Example: d = 12 gives 84 at 0 degrees and 48 at 90 degrees.
-        torna_distanze.a1 = (4 + 3 * Abs(Cos(ang))) * d
+        ' Example: d = 12 gives 60 at 0 degrees and 48 at 90 degrees.
+        torna_distanze.a1 = (4 + Abs(Cos(ang))) * d
         torna_distanze.a2 = 3 * d
         ' This is never below 80 mm: d = 10 gives 80 and d = 12 gives 84.
         torna_distanze.a3f = Math.Max(7 * d, 80)

@@ -393,7 +393,7 @@ Public Class cls_chiodi
         '-------------------------------- FINE  CONTROLLI INIZIALI  °- ----------------------
         '-----------------------------------------------------------------------------------
         Dim Etak As Single
-        Dim Beda, Fki, Faxak As Single
+        Dim Beda, Fki As Single
         Dim ne1, ne2 As numeriEfficaci
 
         'CALCOLO DELLA RESISTENZA A ESTRAZIONE
@@ -477,7 +477,7 @@ Public Class cls_chiodi
                     Case cls_pannello.tipo_GenericoPannello.OSB
                         ' OSB and particleboard strengths use the panel thickness t1, since the
                         ' panel is member 1 here, not the nail penetration.
-                        fh1k = 30 * d ^ -0.3 * t1 ^ 0.6
+                        fh1k = 65 * d ^ -0.7 * t1 ^ 0.1
                     Case cls_pannello.tipo_GenericoPannello.particelle
                         fh1k = 65 * d ^ -0.7 * t1 ^ 0.1
                     Case cls_pannello.tipo_GenericoPannello.fibraGesso
@@ -524,7 +524,7 @@ Public Class cls_chiodi
                     Case cls_pannello.tipo_GenericoPannello.Compensato
                         fh2k = 0.11 * Pannello.rk * d ^ -0.3
                     Case cls_pannello.tipo_GenericoPannello.OSB
-                        fh2k = 30 * d ^ -0.3 * t2 ^ 0.6
+                        fh2k = 65 * d ^ -0.7 * t2 ^ 0.1
                     Case cls_pannello.tipo_GenericoPannello.particelle
                         fh2k = 65 * d ^ -0.7 * t2 ^ 0.1
                     Case cls_pannello.tipo_GenericoPannello.fibraGesso
@@ -957,10 +957,13 @@ Public Class cls_chiodi
                         NumeroEfficace.nef = nf ^ (0.85 + 0.15 / (4 * d) * (df - 10 * d))
                     Case 7 * d To 10 * d
                         NumeroEfficace.nef = nf ^ (0.7 + 0.15 / (3 * d) * (df - 7 * d))
-                    ' Spacings from 4d are reached only with pre-drilling. Below 4d no case
-                    ' matches and nef is left at 0.
+                    ' Spacings from 4d are reached only with pre-drilling. Below 4d the spacing
+                    ' is refused and ret is set False so the caller stops.
                     Case 4 * d To 7 * d
                         NumeroEfficace.nef = nf ^ (0.5 + 0.2 / (3 * d) * (df - 4 * d))
+                    Case Else
+                        MsgBox("DISTANZA FRA ELEMENTI LUNGO FIBRA NON CONSENTITA")
+                        NumeroEfficace.ret = False
                 End Select
             Else
                 If flagSfalsatura Then
@@ -1008,7 +1011,7 @@ Public Class cls_chiodi
         End If
         If flagPreforo = True Then
             '  CALCOLO DELLA DISTANZA TRASVERSALE
-            torna_distanze.a1 = (4 + 3 * Abs(Cos(ang))) * d
+            torna_distanze.a1 = (4 + Abs(Cos(ang))) * d
             torna_distanze.a2 = (3 + Abs(Sin(ang))) * d
             '  CALCOLO DELLA DISTANZA LONGITUDINALE
             torna_distanze.a3f = (7 + 5 * Abs(Cos(ang))) * d

@@ -428,7 +428,7 @@ Public Class cls_perni
                     t1 = t1 - (Delta / 2)
                     t2 = t2 - (Delta / 2)
                 End If
-                If t1 <= 0 Then MsgBox("CONTROLLA LA LUNGHEZZA DEL CONNETTORE") : Return False
+                If t1 <= 0 Or t2 <= 0 Then MsgBox("CONTROLLA LA LUNGHEZZA DEL CONNETTORE") : Return False
 
 
             Case tipoCollegati.LegnoLegnoLegno
@@ -604,6 +604,7 @@ Public Class cls_perni
             r.a4c = 2.5 * d
             r.a4f = (4 * d)
             r.a4 = (4 * d)
+            Return r
         End If
         '1
         r.a1 = (3 + 2 * Math.Abs(Math.Cos(ang))) * d

@@ -448,7 +448,7 @@ Public Class cls_vite
                             Case cls_pannello.tipo_GenericoPannello.Compensato
                                 fh1k = 0.11 * Pannello.rk * d ^ (-0.3)
                             Case cls_pannello.tipo_GenericoPannello.OSB
-                                fh1k = 30 * d ^ (-0.3) * (t1 ^ 0.6)
+                                fh1k = 65 * d ^ (-0.7) * t1 ^ 0.1
                             Case cls_pannello.tipo_GenericoPannello.particelle
                                 fh1k = 65 * d ^ (-0.7) * t1 ^ 0.1
                             Case cls_pannello.tipo_GenericoPannello.fibraGesso
@@ -525,7 +525,7 @@ Public Class cls_vite
                             Case cls_pannello.tipo_GenericoPannello.Compensato
                                 fh2k = 0.11 * Pannello.rk * d ^ (-0.3)
                             Case cls_pannello.tipo_GenericoPannello.OSB
-                                fh2k = 30 * d ^ (-0.3) * (t2 ^ 0.6)
+                                fh2k = 65 * d ^ (-0.7) * t2 ^ 0.1
                             Case cls_pannello.tipo_GenericoPannello.particelle
                                 fh2k = 65 * d ^ (-0.7) * t2 ^ 0.1
                             Case cls_pannello.tipo_GenericoPannello.fibraGesso
@@ -656,7 +656,8 @@ Public Class cls_vite
                         NumeroEfficace.nef = nf
                     Else
                         ' The first match wins, so the bands are df ≥ 14d, 10d to 14d, 7d to 10d
-                        ' and 4d to 7d. nf = 3 with df = 8d gives 3^0.7 ≈ 2.16.
+                        ' and 4d to 7d; below 4d the spacing is refused. nf = 3 with df = 8d gives
+                        ' 3^0.7 ≈ 2.16.
                         Select Case df
                             Case Is >= 14 * d
                                 NumeroEfficace.nef = nf ^ 1
@@ -666,6 +667,9 @@ Public Class cls_vite
                                 NumeroEfficace.nef = nf ^ 0.7
                             Case Is >= 4 * d
                                 NumeroEfficace.nef = nf ^ 0.5
+                            Case Else
+                                MsgBox("DISTANZA FRA ELEMENTI LUNGO FIBRA NON CONSENTITA")
+                                NumeroEfficace.ret = False
                         End Select
                     End If
                 End If
@@ -692,8 +696,8 @@ Public Class cls_vite
                                 NumeroEfficace.nef = nf ^ 0.85
                             Case Is >= 7 * d
                                 NumeroEfficace.nef = nf ^ 0.7
-                            Case Is >= 4 * d
-                                ' Without predrilling the 4d to 7d band is not allowed; ret =
+                            Case Else
+                                ' Without predrilling a spacing below 7d is not allowed; ret =
                                 ' False makes calcola_vite return False.
                                 MsgBox("DISTANZA FRA ELEMENTI LUNGO FIBRA NON CONSENTITA SENZA PREFORTURA")
                                 NumeroEfficace.ret = False
@@ -722,8 +726,8 @@ Public Class cls_vite
         End If
         If d <= 6 Then
             If flagPreforo Then
-                ' Predrilled with d ≤ 6, a1 = (4 + 3|cos|)d. For d = 5 along the grain this is 35.
-                torna_distanze.a1 = (4 + 3 * Math.Abs(Math.Cos(ang))) * d
+                ' Predrilled with d ≤ 6, a1 = (4 + |cos|)d. For d = 5 along the grain this is 25.
+                torna_distanze.a1 = (4 + Math.Abs(Math.Cos(ang))) * d
                 torna_distanze.a2 = (3 + Math.Sin(ang)) * d
                 torna_distanze.a3f = (7 + 5 * Math.Abs(Math.Cos(ang))) * d 'teste filettate
                 torna_distanze.a3c = 7 * d ' teste non filettate

@@ -226,9 +226,9 @@ Public Class cls_graffa
         'di estrazione pull-throug
         Faxk = 0.00002 * (Legno.rk ^ 2)
         Fheadk = 0.00007 * (Legno.rk ^ 2)
-        ' Fheadk * dh ^ 2 is never negative, so this minimum is the shank term Faxk * d * tef. For
-        ' example, with ρk = 350, Faxk = 2.45, d = 5 and tef = 30, the result is 367.5.
-        Faxrk = min_(Faxk * d * tef, Faxk * d * tef + Fheadk * dh ^ 2)
+        ' The point-side withdrawal Faxk * d * tef, or the head-side member t1 with the head if less.
+        ' For example ρk = 350, d = 5, tef = 30, t1 = 20 and dh = 3 give min(367.5, 245 + 77.2).
+        Faxrk = min_(Faxk * d * tef, Faxk * d * t1 + Fheadk * dh ^ 2)
 
         'Definizione delle Lunghezze e Distanze delle fessurazioni
         Select Case collegati
@@ -241,7 +241,7 @@ Public Class cls_graffa
                     Case cls_pannello.tipo_GenericoPannello.Compensato
                         fh1k = 0.11 * Pannello.rk * (d ^ -0.3)
                     Case cls_pannello.tipo_GenericoPannello.OSB
-                        fh1k = 30 * (d ^ -0.3) * (t1 ^ 0.6)
+                        fh1k = 65 * (d ^ -0.7) * (t1 ^ 0.1)
                     Case cls_pannello.tipo_GenericoPannello.particelle
                         fh1k = 65 * (d ^ -0.7) * (t1 ^ 0.1)
                     Case cls_pannello.tipo_GenericoPannello.fibraGesso
@@ -310,8 +310,8 @@ Public Class cls_graffa
                 gamma = 1.0
         End Select
 
-        ' For example rk = 350, d = 5 and gamma = 1 give 6548 · 3.62 / 23 ≈ 1032 N/mm.
-        Kser = (rk ^ (1.5) * d ^ 0.8 / 23) * gamma
+        ' For example rk = 350, d = 5 and gamma = 1 give 6548 · 3.62 / 80 ≈ 297 N/mm.
+        Kser = (rk ^ (1.5) * d ^ 0.8 / 80) * gamma
 
         'estrazione valore nef
         nef1 = nf * 2

@@ -22,6 +22,8 @@ Public Class BulloneTest
         Assert.Equal(5877L, b.Fvrd)
         ' nef = 4^0.9·(84/156)^0.25 = 2.98
         Assert.InRange(b.nef, 2.98, 2.99)
+        ' a1 = (4 + |cos 0|)·d
+        Assert.Equal(60, b.da1_1)
     End Sub
 
     <Fact>

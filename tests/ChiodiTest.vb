@@ -2,10 +2,11 @@ Public Class ChiodiTest
 
     ' chiodi d 4 mm con testa 8 mm, C24, acciaio 6.6 (fuk 600), 2 file da 5, kmod 0.8, forza lungo la fibra
     Private Function Chiodi(lh As Single, collegati As cls_chiodi.tipoCollegati, df As Single, ByRef avvisi_ As Integer,
-                            Optional ferramenta As cls_chiodi.tipoFerramenta = cls_chiodi.tipoFerramenta.ChiodoLiscio) As cls_chiodi
+                            Optional ferramenta As cls_chiodi.tipoFerramenta = cls_chiodi.tipoFerramenta.ChiodoLiscio,
+                            Optional preforo As Boolean = False) As cls_chiodi
         Dim c As cls_chiodi = Nothing
         avvisi_ = Avvisi(Sub() c = New cls_chiodi(4, lh, 8, collegati, 40, 60, 5, 2, df, 20, cls_GL.classe.C24, cls_S.classe.Classe66,
-                                                  cls_pannello.tipo_pannello.OSB3, 600, False, False, False, 0, 0.8, 0, 0, 1.5, ferramenta))
+                                                  cls_pannello.tipo_pannello.OSB3, 600, preforo, False, False, 0, 0.8, 0, 0, 1.5, ferramenta))
         Return c
     End Function
 
@@ -56,6 +57,25 @@ Public Class ChiodiTest
         Dim migliorato = Chiodi(80, cls_chiodi.tipoCollegati.LegnoLegno, 48, n, cls_chiodi.tipoFerramenta.ChiodoAderenzaMigliorata)
         Assert.Equal(196.0F, liscio.Faxrk)
         Assert.Equal(392.0F, migliorato.Faxrk)
+    End Sub
+
+    <Fact>
+    Public Sub Preforo_distanze()
+        Dim n As Integer
+        Dim c = Chiodi(90, cls_chiodi.tipoCollegati.LegnoLegno, 48, n, preforo:=True)
+        Assert.Equal(0, n)
+        ' con preforo a1 = (4 + |cos 0|)·d
+        Assert.Equal(20, c.da1_1)
+    End Sub
+
+    <Fact>
+    Public Sub Pannello_OSB_legno()
+        Dim n As Integer
+        Dim c = Chiodi(100, cls_chiodi.tipoCollegati.PannelloLegno, 48, n)
+        Assert.Equal(0, n)
+        ' OSB di 40 mm: 65·4^-0.7·40^0.1
+        Assert.InRange(c.fh1k, 35.6, 35.7)
+        Assert.True(c.Fvrd > 0)
     End Sub
 
 End Class

@@ -44,6 +44,10 @@ Public Class MaterialiTest
         s.indice_Classe = cls_S.classe.Classe88
         Assert.Equal(cls_S.classe.Classe88, s.indice_Classe)
         Assert.Equal(640.0F, s.fyk)
+        ' classe 6.6: fyk = 0.6·600
+        s.indice_Classe = cls_S.classe.Classe66
+        Assert.Equal(360.0F, s.fyk)
+        s.indice_Classe = cls_S.classe.Classe88
         ' cambia nome ma tiene le resistenze della 8.8
         s.parametri_classeSenzaResistenza(cls_S.classe.S235)
         Assert.Equal("Acciaio tipo S235", s.materiale)
