@@ -476,7 +476,7 @@ Public Class cls_bullone
         torna_distanze.responso = True
         ' Example: d = 12 gives 60 at 0 degrees and 48 at 90 degrees.
         torna_distanze.a1 = (4 + Abs(Cos(ang))) * d
-        torna_distanze.a2 = 3 * d
+        torna_distanze.a2 = 4 * d
         ' This is never below 80 mm: d = 10 gives 80 and d = 12 gives 84.
         torna_distanze.a3f = Math.Max(7 * d, 80)
         ' A NaN angle passes the range check above and falls into Case Else here and in the

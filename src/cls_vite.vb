@@ -728,7 +728,7 @@ Public Class cls_vite
             If flagPreforo Then
                 ' Predrilled with d ≤ 6, a1 = (4 + |cos|)d. For d = 5 along the grain this is 25.
                 torna_distanze.a1 = (4 + Math.Abs(Math.Cos(ang))) * d
-                torna_distanze.a2 = (3 + Math.Sin(ang)) * d
+                torna_distanze.a2 = (3 + Math.Abs(Math.Sin(ang))) * d
                 torna_distanze.a3f = (7 + 5 * Math.Abs(Math.Cos(ang))) * d 'teste filettate
                 torna_distanze.a3c = 7 * d ' teste non filettate
                 If d < 5 Then

@@ -22,8 +22,9 @@ Public Class BulloneTest
         Assert.Equal(5877L, b.Fvrd)
         ' nef = 4^0.9·(84/156)^0.25 = 2.98
         Assert.InRange(b.nef, 2.98, 2.99)
-        ' a1 = (4 + |cos 0|)·d
+        ' a1 = (4 + |cos 0|)·d, a2 = 4d
         Assert.Equal(60, b.da1_1)
+        Assert.Equal(48, b.da2_1)
     End Sub
 
     <Fact>

@@ -2,10 +2,10 @@ Public Class ViteTest
 
     ' viti d 5 mm (nocciolo 3.5), C24, acciaio 8.8, 2 file da 4 a 60 mm, senza preforo, kmod 0.8
     Private Function Vite(collegati As cls_vite.tipoCollegati, lh As Single, dh As Single, t1 As Single, t2 As Single, lFiletto As Single,
-                          ByRef avvisi_ As Integer, Optional preforo As Boolean = False) As cls_vite
+                          ByRef avvisi_ As Integer, Optional preforo As Boolean = False, Optional ang As Single = 0) As cls_vite
         Dim v As cls_vite = Nothing
         avvisi_ = Avvisi(Sub() v = New cls_vite(5, lh, dh, collegati, t1, t2, 4, 2, 60, 25, cls_GL.classe.C24, cls_S.classe.Classe88,
-                                                preforo, False, False, 0, 0.8, 0, 0, 1.5, cls_pannello.tipo_pannello.OSB3, 600, 3.5, 5, lFiletto, Math.PI / 2))
+                                                preforo, False, False, 0, 0.8, ang, ang, 1.5, cls_pannello.tipo_pannello.OSB3, 600, 3.5, 5, lFiletto, Math.PI / 2))
         Return v
     End Function
 
@@ -30,6 +30,9 @@ Public Class ViteTest
         Assert.Equal(0, n)
         ' d ≤ 6 con preforo: a1 = (4 + |cos 0|)·d
         Assert.Equal(25, v.da1_1)
+        ' a 270° a2 = (3 + |sin|)·d
+        v = Vite(cls_vite.tipoCollegati.LegnoLegno, 100, 25, 40, 80, 60, n, True, 3 * Math.PI / 2)
+        Assert.Equal(20, v.da2_1)
     End Sub
 
     <Fact>
