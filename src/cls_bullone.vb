@@ -250,22 +250,22 @@ Public Class cls_bullone
                 spessore_pannello = 0
 
             Case Comuni.tipoCollegati.PannelloLegno
-                Materiale_t1 = materiali.legno
-                Materiale_t2 = materiali.pannello
-                MassaVolumetrica_t1 = Legno.rk
-                MassaVolumetrica_t2 = Pannello.rk
+                Materiale_t1 = materiali.pannello
+                Materiale_t2 = materiali.legno
+                MassaVolumetrica_t1 = Pannello.rk
+                MassaVolumetrica_t2 = Legno.rk
 
                 spessore_acciaio = 0
-                spessore_pannello = t2
+                spessore_pannello = t1
 
             Case Comuni.tipoCollegati.PannelloLegnoPannello
-                Materiale_t1 = materiali.legno
-                Materiale_t2 = materiali.pannello
-                MassaVolumetrica_t1 = Legno.rk
-                MassaVolumetrica_t2 = Pannello.rk
+                Materiale_t1 = materiali.pannello
+                Materiale_t2 = materiali.legno
+                MassaVolumetrica_t1 = Pannello.rk
+                MassaVolumetrica_t2 = Legno.rk
 
                 spessore_acciaio = 0
-                spessore_pannello = t2
+                spessore_pannello = t1
 
             Case Comuni.tipoCollegati.LegnoPannelloLegno
                 Materiale_t1 = materiali.legno

@@ -196,12 +196,12 @@ Public Class cls_vite
                 Me.spessore_pannello = t1
 
             Case tipoCollegati.PannelloLegnoPannello
-                Me.Materiale_t1 = materiali.legno
-                Me.Materiale_t2 = materiali.pannello
-                Me.MassaVolumetrica_t1 = Legno.rk
-                Me.MassaVolumetrica_t2 = Pannello.rk
+                Me.Materiale_t1 = materiali.pannello
+                Me.Materiale_t2 = materiali.legno
+                Me.MassaVolumetrica_t1 = Pannello.rk
+                Me.MassaVolumetrica_t2 = Legno.rk
                 Me.spessore_acciaio = 0
-                Me.spessore_pannello = t2
+                Me.spessore_pannello = t1
 
 
             Case tipoCollegati.LegnoPannelloLegno

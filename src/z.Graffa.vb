@@ -102,12 +102,12 @@ Public Class cls_graffa
                 spessore_pannello = t1
 
             Case tipoCollegati.PannelloLegnoPannello
-                Materiale_t1 = materiali.legno
-                Materiale_t2 = materiali.pannello
-                MassaVolumetrica_t1 = Legno.rk
-                MassaVolumetrica_t2 = Pannello.rk
+                Materiale_t1 = materiali.pannello
+                Materiale_t2 = materiali.legno
+                MassaVolumetrica_t1 = Pannello.rk
+                MassaVolumetrica_t2 = Legno.rk
                 spessore_acciaio = 0
-                spessore_pannello = t2
+                spessore_pannello = t1
 
             Case tipoCollegati.LegnoPannelloLegno
                 Materiale_t1 = materiali.legno

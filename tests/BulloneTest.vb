@@ -51,6 +51,10 @@ Public Class BulloneTest
         Assert.Equal(0, n)
         ' OSB di 18 mm: 50·12^-0.6·18^0.2
         Assert.InRange(b.fh1k, 20.0, 20.1)
+        ' il pannello è l'elemento 1: sono suoi materiale, massa volumetrica e spessore
+        Assert.Equal(cls_bullone.materiali.pannello, b.Materiale_t1)
+        Assert.Equal(600.0F, b.MassaVolumetrica_t1)
+        Assert.Equal(18, b.spessore_pannello)
         Assert.True(b.Fvrd > 0)
         Assert.True(b.Fvrdtot > 0)
     End Sub

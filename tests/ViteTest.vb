@@ -56,6 +56,14 @@ Public Class ViteTest
         Assert.InRange(v.fh1k, 28.1, 28.2)
         Assert.Equal(2520.0F, v.Faxrk)
         Assert.True(v.Fvrdtot > 0)
+        ' l'elemento 1 è il pannello: a1 = (5 + 7·|cos 0|)·d ridotto a 0.85 per l'OSB, pieno nel legno
+        Assert.Equal(51, v.da1_1)
+        Assert.Equal(60, v.da1_2)
+        ' pannello–legno–pannello non è ammesso, ma anche lì il pannello è l'elemento 1
+        v = Vite(cls_vite.tipoCollegati.PannelloLegnoPannello, 80, 10, 18, 80, 50, n)
+        Assert.Equal(1, n)
+        Assert.Equal(cls_vite.materiali.pannello, v.Materiale_t1)
+        Assert.Equal(18, v.spessore_pannello)
     End Sub
 
     <Fact>
