@@ -222,20 +222,20 @@ Module Resistenze
             ' Member 1 or 2 of the weakest mode before the rope effect decides whether a1 or a2 is
             ' used. Entry 1 always has elemento 1 or 2, and only positive entries replace it, so
             ' alfa always ends up as a1 or a2.
-            Dim viSez As Short = MinOverZeroRk(.Fvrk).elemento
+            Dim elementoMin As Short = MinOverZeroRk(.Fvrk).elemento
             Dim alfa As Single
-            If viSez = 1 Then
+            If elementoMin = 1 Then
                 alfa = a1
-            ElseIf viSez = 2 Then
+            ElseIf elementoMin = 2 Then
                 alfa = a2
             Else
 
             End If
             ' With alfa in radians, tangV = cos²(alfa)·nef/nf + sin²(alfa). For example, nef 3.2
             ' and nf 4 give 0.8 at alfa 0 and 1 at alfa π/2.
-            Dim sino As Single = Math.Cos(alfa) * nef / nf
-            Dim coso As Single = Math.Sin(alfa)
-            Dim tangV As Single = sino * Math.Cos(alfa) + coso * Math.Sin(alfa)
+            Dim cosRidotto As Single = Math.Cos(alfa) * nef / nf
+            Dim seno As Single = Math.Sin(alfa)
+            Dim tangV As Single = cosRidotto * Math.Cos(alfa) + seno * Math.Sin(alfa)
             ' Assigning a Single to a Long rounds to the nearest integer, so the fractions of a
             ' force unit are lost in every Fvrk and Fetc value.
             Dim FvarkMin As Long = MinOverZero(.Fvrk).R.h
