@@ -373,17 +373,17 @@ Public Class cls_bullone
                 '   |.rezzo| sul lato del legno: 
                 '----------------------------------------
                 fh0k = 0.082 * (1 - 0.01 * d) * Legno.rk
-                Dim const_90 As Single = 1.35 + 0.015 * d
-                fh1k = fh0k / (const_90 * Sin(a1) ^ 2 + Cos(a1) ^ 2)
-                fh2k = fh0k / (const_90 * Sin(a2) ^ 2 + Cos(a2) ^ 2)
+                Dim K90 As Single = 1.35 + 0.015 * d
+                fh1k = fh0k / (K90 * Sin(a1) ^ 2 + Cos(a1) ^ 2)
+                fh2k = fh0k / (K90 * Sin(a2) ^ 2 + Cos(a2) ^ 2)
         End Select
 
-        Dim fuk As Single
-        ' The local fuk is a factor, not a strength, so Myk works out as 0.3 * Acciaio_bulloni.fuk
-        ' * d ^ 2.6. Example: d = 12 and Acciaio_bulloni.fuk = 800 give 0.3 * 800 * 639, about 153
+        Dim ks As Single
+        ' ks * d ^ 3 / 6 equals 0.3 * d ^ 2.6, so Myk works out as 0.3 * Acciaio_bulloni.fuk * d ^ 2.6.
+        ' Example: d = 12 and Acciaio_bulloni.fuk = 800 give 0.3 * 800 * 639, about 153
         ' 400 N*mm.
-        fuk = 1.8 / d ^ 0.4
-        Myk = fuk * Acciaio_bulloni.fuk * d ^ 3 / 6
+        ks = 1.8 / d ^ 0.4
+        Myk = ks * Acciaio_bulloni.fuk * d ^ 3 / 6
 
 
         'Aliquota contributo a trazione
@@ -641,19 +641,19 @@ Public Class cls_bullone
 
         End Select
 
-        Dim jmin As Short = MinOverZero(Fvrk).elemento
+        Dim elementoMin As Short = MinOverZero(Fvrk).elemento
         Dim Fvrk05 As Long
-        Dim Fventov, Fventav, Fvento, ang As Single
+        Dim cosRidotto, seno, riduzioneGruppo, ang As Single
 
-        If jmin = 1 Then
+        If elementoMin = 1 Then
             ang = a1
-        ElseIf jmin = 2 Then
+        ElseIf elementoMin = 2 Then
             ang = a2
         Else
         End If
-        Fventov = Cos(ang) * nef / nf
-        Fventav = Sin(ang)
-        Fvento = Fventov * Cos(ang) + Fventav * Sin(ang)
+        cosRidotto = Cos(ang) * nef / nf
+        seno = Sin(ang)
+        riduzioneGruppo = cosRidotto * Cos(ang) + seno * Sin(ang)
         '- - - - - - - - - - - - - - - - - -
         Fvrk05 = MinOverZero(Fvrk).h
         Fvrk05 = Fvrk05 * kef
@@ -722,7 +722,7 @@ Public Class cls_bullone
         Fvrd = FvarkMin * kmod_ / gammaMlegno
 
         FconnRd = Fvrd * nTagli
-        FvrdtotConn = FconnRd * Fvento
+        FvrdtotConn = FconnRd * riduzioneGruppo
         Fvrdtot = FvrdtotConn * nc * nf
 
         If fase_debug Then
