@@ -289,14 +289,14 @@ Public Class cls_chiodi
             End Select
         End If
         Dim nota As String = ""
-        Dim tR, t1R As Int16
+        Dim spTesta, spPunta As Int16
         Select Case collegati
             Case tipoCollegati.LegnoLegno
                 '   PER IL LEGNO LO SPESSORE DA CONTROLLARE è LA PROFONDITA DI MENO RISPETTO ALL'ASSE
-                tR = t1
-                ' t1R keeps the point-side member thickness from before it is overwritten, so the
-                ' penetration check can tell a too-thin member from a too-short nail.
-                t1R = t2
+                spTesta = t1
+                ' spPunta keeps the point-side member thickness from before it is overwritten, so
+                ' the penetration check can tell a too-thin member from a too-short nail.
+                spPunta = t2
                 ' tef is the nail length left for the point-side member once the head-side
                 ' thickness is deducted. It is capped at that member's thickness, and the member
                 ' thickness is then replaced by tef so the strength formulas work on actual
@@ -309,8 +309,8 @@ Public Class cls_chiodi
                 End If
                 t2 = tef
             Case tipoCollegati.LegnoLegnoLegno
-                tR = t1 + t2
-                t1R = t1
+                spTesta = t1 + t2
+                spPunta = t1
                 tef = (lh - t1 - t2)
                 If tef > t1 Then
                     tef = t1
@@ -318,8 +318,8 @@ Public Class cls_chiodi
                 End If
                 t1 = tef
             Case tipoCollegati.AcciaioLegno
-                tR = t2
-                t1R = t1
+                spTesta = t2
+                spPunta = t1
                 tef = (lh - spessore_acciaio)
                 If tef > t1 Then
                     tef = t1
@@ -335,8 +335,8 @@ Public Class cls_chiodi
                 MsgBox("CHIODI NON AMMESSI")
                 Return False
             Case tipoCollegati.PannelloLegno
-                tR = t1
-                t1R = t2
+                spTesta = t1
+                spPunta = t2
                 tef = (lh - spessore_pannello)
                 If tef > t2 Then
                     tef = t2
@@ -345,8 +345,8 @@ Public Class cls_chiodi
                 t2 = tef
 
             Case tipoCollegati.LegnoPannelloLegno
-                tR = t1 + t2
-                t1R = t1
+                spTesta = t1 + t2
+                spPunta = t1
                 tef = (lh - t1 - spessore_pannello)
                 If tef > t1 Then
                     tef = t1
@@ -370,7 +370,7 @@ Public Class cls_chiodi
             ' hence the separate message; otherwise the nail is too short. Both paths stop the
             ' calculation. Example: d=3 needs 18 mm pre-drilled, 24 mm otherwise.
             If tef / 6 < d Then
-                If t1R < 6 * d Then
+                If spPunta < 6 * d Then
                     MsgBox("Spessore lato punta minore della lunghezza minima di penetrazione ( " & Format$(6 * d, "00") & "mm (6d))")
                     Return False
                 Else
@@ -380,7 +380,7 @@ Public Class cls_chiodi
             End If
         Else
             If tef / 8 < d Then
-                If t1R < 8 * d Then
+                If spPunta < 8 * d Then
                     MsgBox("Spessore lato punta minore della lunghezza minima di penetrazione ( " & Format$(8 * d, "00") & "mm (8d))")
                     Return False
                 Else
@@ -392,8 +392,7 @@ Public Class cls_chiodi
         '-----------------------------------------------------------------------------------
         '-------------------------------- FINE  CONTROLLI INIZIALI  °- ----------------------
         '-----------------------------------------------------------------------------------
-        Dim Etak As Single
-        Dim Beda, Fki As Single
+        Dim fattorePenetrazione, Fhead As Single
         Dim ne1, ne2 As numeriEfficaci
 
         'CALCOLO DELLA RESISTENZA A ESTRAZIONE
@@ -407,16 +406,15 @@ Public Class cls_chiodi
                     ' Withdrawal parameter 2e-5·rk², taken from the timber density because the
                     ' point sits in timber. Example: rk=350 gives 2.45 N/mm².
                     Faxk = 0.00002 * Legno.rk ^ 2
-                    Etak = tef
                     ' Between 6d and 8d of penetration the withdrawal strength is scaled linearly:
-                    ' Beda is 0 at tef=6d and 1 at tef=8d. Example: d=4, tef=28 gives 28/8-3 =
-                    ' 0.5.
-                    If Etak < d * 8 Then
-                        Beda = tef / (2 * d) - 3
+                    ' fattorePenetrazione is 0 at tef=6d and 1 at tef=8d. Example: d=4, tef=28
+                    ' gives 28/8-3 = 0.5.
+                    If tef < d * 8 Then
+                        fattorePenetrazione = tef / (2 * d) - 3
                     Else
-                        Beda = 1
+                        fattorePenetrazione = 1
                     End If
-                    Faxak = Faxk * d * tef * Beda
+                    Faxak = Faxk * d * tef * fattorePenetrazione
                     Select Case collegati
                         ' Only the point-side withdrawal governs here; no head pull-through term
                         ' is taken when the head side is steel.
@@ -426,25 +424,24 @@ Public Class cls_chiodi
                             ' The head pulls through the panel, so the panel density is used.
                             ' Example: rk=600, dh=7 gives 0.00007·360000·49, about 1235.
                             Fheadk = 0.00007 * Pannello.rk ^ 2
-                            Fki = Fheadk * dh ^ 2
-                            Faxrk = min_(Faxak, Fki)
+                            Fhead = Fheadk * dh ^ 2
+                            Faxrk = min_(Faxak, Fhead)
                         Case Else
                             Fheadk = 0.00007 * Legno.rk ^ 2
-                            Fki = Fheadk * dh ^ 2
-                            Faxrk = min_(Faxak, Fki)
+                            Fhead = Fheadk * dh ^ 2
+                            Faxrk = min_(Faxak, Fhead)
                     End Select
                 Case tipoFerramenta.ChiodoLiscio
                     Faxk = 0.00002 * Legno.rk ^ 2
                     Dim Faxak2 As Single
-                    Etak = tef
-                    ' For smooth nails the linear scaling runs from Beda=0 at tef=8d to Beda=1 at
-                    ' tef=12d. Example: d=4, tef=40 gives 40/16-2 = 0.5.
-                    If Etak < d * 12 Then
-                        Beda = tef / (4 * d) - 2
+                    ' For smooth nails the linear scaling runs from fattorePenetrazione=0 at tef=8d
+                    ' to fattorePenetrazione=1 at tef=12d. Example: d=4, tef=40 gives 40/16-2 = 0.5.
+                    If tef < d * 12 Then
+                        fattorePenetrazione = tef / (4 * d) - 2
                     Else
-                        Beda = 1
+                        fattorePenetrazione = 1
                     End If
-                    Faxak = Faxk * d * tef * Beda
+                    Faxak = Faxk * d * tef * fattorePenetrazione
                     ' Faxak2 is the withdrawal along the shank left in the head-side member (lh -
                     ' tef). For smooth nails it is added to the head pull-through before comparing
                     ' with the point-side withdrawal.
@@ -454,12 +451,12 @@ Public Class cls_chiodi
                             Faxrk = Faxak
                         Case tipoCollegati.PannelloLegno
                             Fheadk = 0.00007 * Pannello.rk ^ 2
-                            Fki = Fheadk * dh ^ 2
-                            Faxrk = min_(Faxak, Fki + Faxak2)
+                            Fhead = Fheadk * dh ^ 2
+                            Faxrk = min_(Faxak, Fhead + Faxak2)
                         Case Else
                             Fheadk = 0.00007 * Legno.rk ^ 2
-                            Fki = Fheadk * dh ^ 2
-                            Faxrk = min_(Faxak, Fki + Faxak2)
+                            Fhead = Fheadk * dh ^ 2
+                            Faxrk = min_(Faxak, Fhead + Faxak2)
                     End Select
             End Select
 
@@ -776,26 +773,26 @@ Public Class cls_chiodi
                 End If
         End Select
 
-        Dim istar As Short
-        istar = MinOverZero(Fvrk).elemento
+        Dim elementoMin As Short
+        elementoMin = MinOverZero(Fvrk).elemento
 
         '    CALCOLO DEL COEFFICIENTE CS DEL CONTRIBUTO DI FUNE
         Dim FvrkMinimo As Int64
-        Dim cs_contributo, ry_1, rcx_1, ang As Single
-        ' ang stays 0 when istar is neither 1 nor 2.
-        Select Case istar
+        Dim cosRidotto, seno, riduzioneGruppo, ang As Single
+        ' ang stays 0 when elementoMin is neither 1 nor 2.
+        Select Case elementoMin
             Case 1
                 ang = a1
             Case 2
                 ang = a2
         End Select
-        ' rcx_1 works out to (nef/nf)·cos² + sin² of the governing member's angle, so only the
-        ' along-grain share is reduced by the effective-number ratio. Example with nef/nf = 0.786:
-        ' 0° gives 0.786, 30° gives 0.84, 90° gives 1.
-        cs_contributo = Cos(ang) * (nef) / nf
-        ry_1 = Sin(ang)
+        ' riduzioneGruppo works out to (nef/nf)·cos² + sin² of the governing member's angle, so
+        ' only the along-grain share is reduced by the effective-number ratio. Example with nef/nf
+        ' = 0.786: 0° gives 0.786, 30° gives 0.84, 90° gives 1.
+        cosRidotto = Cos(ang) * (nef) / nf
+        seno = Sin(ang)
 
-        rcx_1 = cs_contributo * Cos(ang) + ry_1 * Sin(ang)
+        riduzioneGruppo = cosRidotto * Cos(ang) + seno * Sin(ang)
 
         FvrkMinimo = MinOverZero(Fvrk).c
         ' CONTRIBUTO DEL COEFFICIENTE 1
@@ -866,13 +863,13 @@ Public Class cls_chiodi
         '                PER ORA NON ESEGUE L'INCREMENTO, SUCCESSIVAMENTE ASSUME IL NOME DI FVRK
         FvarkMin = FvarkMin * ks1
         '                CALCOLO DELLA RESISTENZA DI PROGETTO PER UN CHIODO PER UN PIANO DI TAGLIO
-        Fvrd = CType(FvarkMin * kmod_ / gammaMlegno, Int64)
+        Fvrd = FvarkMin * kmod_ / gammaMlegno
         'CALCOLO DELLA RESISTENZA DI PROGETTO PER UN CHIODO IN FUNZIONE DEL N° PIANI DI TAGLIO
         FconnRd = Fvrd * nTagli
 
         ' FvrdtotConn and Fvrdtot are Int64, so the angle-reduced value is rounded before it is
         ' multiplied by the nail count.
-        FvrdtotConn = FconnRd * rcx_1
+        FvrdtotConn = FconnRd * riduzioneGruppo
         Fvrdtot = FvrdtotConn * nc * nf
         Fatot = Faxrk * nc * nf
         Fadtot = Fatot * kmod_ / gammaMlegno
@@ -936,9 +933,6 @@ Public Class cls_chiodi
     ''' </summary>
     Private Function NumeroEfficace(ang As Single) As numeriEfficaci
         NumeroEfficace.ret = True
-        Dim rcx_1, ry_1 As Single
-        rcx_1 = 1 * Cos(ang * PI / 180)
-        ry_1 = 1 * Sin(ang * PI / 180)
 
 
         If nf > 1 Then

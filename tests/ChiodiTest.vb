@@ -51,7 +51,7 @@ Public Class ChiodiTest
 
     <Fact>
     Public Sub Aderenza_migliorata_estrazione()
-        ' tef = 40 mm = 10d: il chiodo liscio vale metà (Beda 0.5), quello ad aderenza migliorata intero
+        ' tef = 40 mm = 10d: il chiodo liscio vale metà (fattorePenetrazione 0.5), quello ad aderenza migliorata intero
         Dim n As Integer
         Dim liscio = Chiodi(80, cls_chiodi.tipoCollegati.LegnoLegno, 48, n)
         Dim migliorato = Chiodi(80, cls_chiodi.tipoCollegati.LegnoLegno, 48, n, cls_chiodi.tipoFerramenta.ChiodoAderenzaMigliorata)
