@@ -693,7 +693,7 @@ Public Class cls_perni
     Public Sub Calcola_resistenze(kmod_ As Single)
         ' beta = fh2k / fh1k. With equal angles and equal timber it is 1.
         beta = fh2k / fh1k
-        Dim par As Single = 1
+        Dim ks1 As Single = 1
         '1. Parete 1
         '2. Parete 2
         '3. nef
@@ -830,39 +830,39 @@ Public Class cls_perni
         End Select
 
 
-        Dim A_tmp As Short
-        Dim x_tmp As Single
-        Dim cos_tmp As Single
-        Dim Risultante_tmp As Single
-        Dim FvRd_tmp As Long
+        Dim elementoMin As Short
+        Dim ang As Single
+        Dim cosRidotto As Single
+        Dim riduzioneGruppo As Single
+        Dim FvrkMinimo As Long
         ' The governing member (1 or 2) decides which side's angle, a1 or a2, sets the reduction
         ' for the effective fastener count.
-        A_tmp = MinOverZero(Fvrk).elemento
+        elementoMin = MinOverZero(Fvrk).elemento
         'definisce angolo
-        Select Case A_tmp
+        Select Case elementoMin
             Case 1
-                x_tmp = a1
+                ang = a1
             Case 2
-                x_tmp = a2
+                ang = a2
             Case tipoCollegati.PannelloLegno, tipoCollegati.PannelloLegnoPannello
         End Select
-        ' Risultante_tmp = cos² * nef/nf + sin². Along the grain (x_tmp = 0) the reduction is
-        ' nef/nf, for example 2.742/4 = 0.686. Across the grain (x_tmp = π/2) it is 1. If A_tmp is
-        ' 0, x_tmp stays 0 and the full nef/nf reduction applies.
-        cos_tmp = Math.Cos(x_tmp) * nef / (nf)
-        Dim sen_tmp As Single = Math.Sin(x_tmp)
-        Risultante_tmp = cos_tmp * Math.Cos(x_tmp) + sen_tmp * Math.Sin(x_tmp)
-        FvRd_tmp = MinOverZero(Fvrk).f
-        FvRd_tmp = FvRd_tmp * par
+        ' riduzioneGruppo = cos² * nef/nf + sin². Along the grain (ang = 0) the reduction is
+        ' nef/nf, for example 2.742/4 = 0.686. Across the grain (ang = π/2) it is 1. If elementoMin
+        ' is 0, ang stays 0 and the full nef/nf reduction applies.
+        cosRidotto = Math.Cos(ang) * nef / (nf)
+        Dim seno As Single = Math.Sin(ang)
+        riduzioneGruppo = cosRidotto * Math.Cos(ang) + seno * Math.Sin(ang)
+        FvrkMinimo = MinOverZero(Fvrk).f
+        FvrkMinimo = FvrkMinimo * ks1
         ' Each rope-effect increment added below is capped at Faxrk/4. Both Faxrk and
         ' aliquota_contributo are reset to 0 in calcola_perno, so on this path the additions are
         ' zero.
         contributo_trazione = Faxrk / 4
         Dim parziale As Long
-        If (FvRd_tmp * aliquota_contributo) > contributo_trazione Then
+        If (FvrkMinimo * aliquota_contributo) > contributo_trazione Then
             parziale = contributo_trazione
         Else
-            parziale = (FvRd_tmp * aliquota_contributo)
+            parziale = (FvrkMinimo * aliquota_contributo)
         End If
 
         Select Case collegati
@@ -930,16 +930,16 @@ Public Class cls_perni
         ' The minimum is taken after the increments, so an increment can change which mode
         ' governs.
         FvarkMin = MinOverZero(Fvrk).f
-        FvarkMin = FvarkMin * par
+        FvarkMin = FvarkMin * ks1
         ' Example: FvarkMin = 5000, kmod 0.8, gammaMlegno 1.5 gives Fvrd = Round(5000 * 0.8 / 1.5)
         ' = 2667 per shear plane. Math.Round rounds halves to the even neighbour.
         Fvrd = Math.Round(FvarkMin * kmod_ / gammaMlegno)
         ' With nTagli = 2 this becomes 5334. The next two results are Long, so each multiplication
         ' by a Single is rounded on assignment.
         FconnRd = Fvrd * nTagli
-        ' Example: Risultante_tmp 0.686 turns 5334 into 3659. Example: 3659 * nc 2 * nf 4 gives
+        ' Example: riduzioneGruppo 0.686 turns 5334 into 3659. Example: 3659 * nc 2 * nf 4 gives
         ' Fvrdtot = 29272.
-        FvrdtotConn = FconnRd * Risultante_tmp
+        FvrdtotConn = FconnRd * riduzioneGruppo
         Fvrdtot = FvrdtotConn * nc * nf
         If Me.fase_debug = True Then
             ' mette dati in debug
