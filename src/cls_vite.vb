@@ -285,8 +285,6 @@ Public Class cls_vite
 
 
             Case tipoCollegati.LegnoLegnoLegno
-                Dim tft As Single
-                tft = t1
                 spTesta = t1 + t2
                 spPunta = t1
                 ' The screw crosses two members before reaching the third. A tef of zero or less
@@ -301,8 +299,6 @@ Public Class cls_vite
                     Return False '
                 End If
                 t1 = tef
-                Dim tefEstr1 As Single
-                tefEstr1 = lh - lFiletto
                 tefEstr = Math.Min(tef - dFiletto, lFiletto - dFiletto) ' asse z norme vite
 
             Case tipoCollegati.AcciaioLegno
@@ -390,10 +386,10 @@ Public Class cls_vite
             ' Fheadk and nefe then keep whatever they held before.
             Faxrk = estrazione
         Else
-            Dim aappo As Single
-            aappo = Math.PI * dNocciolo ^ 2 / 4
+            Dim areaNocciolo As Single
+            areaNocciolo = Math.PI * dNocciolo ^ 2 / 4
             ' Tensile capacity of the core section: π·dNocciolo²/4 × fyk / 1.05.
-            Fax_km = aappo * Acciaio_viti.fyk / gammaMacciaioVite
+            Fax_km = areaNocciolo * Acciaio_viti.fyk / gammaMacciaioVite
 
 
             ' nefe/(nf·nc) equals (nf·nc)^-0.1 and lowers each screw's withdrawal in a group. With
@@ -429,10 +425,9 @@ Public Class cls_vite
         ' Calcolo resistente vite
         Select Case collegati
             Case tipoCollegati.PannelloLegno
-                Dim ddd As Single = d
                 ' For panels, gypsum fibre is rejected above 6 mm and, at 6 mm or less, accepted
                 ' only from 3.5 mm up.
-                Select Case ddd
+                Select Case d
                     Case Is > 6
                         Select Case Pannello.tipoGenerale
                             Case cls_pannello.tipo_GenericoPannello.Compensato
@@ -566,8 +561,7 @@ Public Class cls_vite
         End Select
         ' Calcolo resistenze
         Dim kfu As Single
-        Dim dTest As Single = d
-        Select Case dTest
+        Select Case d
             Case Is > 6
                 ' Both branches give Myk = kfu·fuk·d³/6 with kfu = 1.8/d^0.4. For d = 5, kfu ≈
                 ' 0.946, Wplb ≈ 20.8 and Myk ≈ 19.7 × fuk. Only the d ≤ 6 branch stores Wplb.
@@ -980,7 +974,7 @@ Public Class cls_vite
         beta = fh2k / fh1k
         ' Taglio singolo nel caso malto 
         'NB non come in malto
-        Dim str1 As Single = 1 ' valori inseriti dall utente
+        Dim ks1 As Single = 1 ' valori inseriti dall utente
         ' Slots 1 to 6 hold the failure modes and slot 0 is unused. elemento gives the member
         ' whose angle governs that mode; 0 means none.
         ReDim Fvrk(6)
@@ -1105,25 +1099,25 @@ Public Class cls_vite
                 End If
         End Select
         'calcola parte flessione
-        Dim ele As Short = MinOverZero(Fvrk).elemento
+        Dim elementoMin As Short = MinOverZero(Fvrk).elemento
         Dim ang As Single
         ' This is the angle of the member named by the lowest mode. If elemento is neither 1 nor
         ' 2, ang stays 0.
-        If ele = 1 Then
+        If elementoMin = 1 Then
             ang = Me.a1
-        ElseIf ele = 2 Then
+        ElseIf elementoMin = 2 Then
             ang = Me.a2
         Else
 
         End If
 
-        Dim AliquotaConnettore As Single = Math.Cos(ang) * Me.nef / Me.nf
-        Dim braccio As Single = Math.Sin(ang)
+        Dim cosRidotto As Single = Math.Cos(ang) * Me.nef / Me.nf
+        Dim seno As Single = Math.Sin(ang)
 
-        Dim braccioFin As Single = AliquotaConnettore * Math.Cos(ang) + braccio * Math.Sin(ang)
+        Dim riduzioneGruppo As Single = cosRidotto * Math.Cos(ang) + seno * Math.Sin(ang)
 
-        Dim ris As Long = MinOverZero(Fvrk).g
-        ris = ris * str1
+        Dim FvrkMinimo As Long = MinOverZero(Fvrk).g
+        FvrkMinimo = FvrkMinimo * ks1
 
         ' The withdrawal increment added to the yield modes below is capped at a quarter of Faxrk.
         ' With aliquota_contributo = 1 a mode gains min(itself, Faxrk/4). With Faxrk = 2000 the
@@ -1131,16 +1125,17 @@ Public Class cls_vite
         Me.contributo_trazione = Me.Faxrk / 4
 
         Dim contributo As Long
-        If ris * aliquota_contributo > contributo_trazione Then
+        If FvrkMinimo * aliquota_contributo > contributo_trazione Then
             contributo = contributo_trazione
         Else
-            contributo = ris * aliquota_contributo
+            contributo = FvrkMinimo * aliquota_contributo
         End If
         'MINIMO SINGOLO CONNETTORE
         Select Case collegati
             Case tipoCollegati.LegnoLegno, tipoCollegati.LegnoLegnoLegno, tipoCollegati.PannelloLegno, tipoCollegati.PannelloLegnoPannello, tipoCollegati.LegnoPannelloLegno
-                ' Modes 1 and 2 are pure embedment and get no increment; only modes 3 to 6 do. ele
-                ' and ris above were taken from the values before these increments.
+                ' Modes 1 and 2 are pure embedment and get no increment; only modes 3 to 6 do.
+                ' elementoMin and FvrkMinimo above were taken from the values before these
+                ' increments.
                 If Fvrk(3).g * aliquota_contributo > contributo_trazione Then
                     Fvrk(3).g += contributo_trazione
                 Else
@@ -1195,7 +1190,7 @@ Public Class cls_vite
         End Select
 
         FvarkMin = MinOverZero(Fvrk).g
-        FvarkMin = (FvarkMin * str1)
+        FvarkMin = (FvarkMin * ks1)
         ' Fvrd is a Long, so the design value is rounded to a whole number. FvarkMin = 1500, kmod
         ' = 0.8 and gammaMlegno = 1.5 give 800.
         Fvrd = FvarkMin * kmod_ / gammaMlegno
@@ -1205,12 +1200,12 @@ Public Class cls_vite
 
 
         ' FconnRd is scaled by nef/nf·cos² + sin² of the governing angle, since
-        ' AliquotaConnettore·cos + braccio·sin reduces to that. The factor is nef/nf along the
+        ' cosRidotto·cos + seno·sin reduces to that. The factor is nef/nf along the
         ' grain and 1 across it. With nef/nf = 0.8 and FconnRd = 800 along the grain, one screw
         ' counts for 640.
-        FvrdtotConn = (FconnRd * braccioFin)
+        FvrdtotConn = (FconnRd * riduzioneGruppo)
         ' All nf·nc screws are counted here because the nef/nf reduction already sits in
-        ' braccioFin. For example, 640 × 2 columns × 4 rows gives 5120.
+        ' riduzioneGruppo. For example, 640 × 2 columns × 4 rows gives 5120.
         Fvrdtot = (FvrdtotConn * nc * nf)
         If fase_debug Then
             Debug.WriteLine("")
