@@ -163,31 +163,31 @@ Public Class cls_graffa
         End Select
 
         'Lunghezza effettiva di infissione t_ef
-        Dim bug As String
-        Dim t2min As Short
-        Dim t1min As Short
+        Dim nota As String
+        Dim spPunta As Short
+        Dim spTesta As Short
         Select Case collegati
             Case tipoCollegati.LegnoLegno
-                t1min = t1
-                t2min = t2
+                spTesta = t1
+                spPunta = t2
                 tef = lh - t1
                 If tef > t2 Then
                     tef = t2
-                    bug = "il collegamento esce dalla parte opposta"
+                    nota = "il collegamento esce dalla parte opposta"
                 End If
                 ' From here on t2 holds the effective penetration tef, not the member thickness,
                 ' so every later formula that reads t2 uses tef. For example lh = 50, t1 = 20 and
-                ' t2 = 40 give tef = 30 and t2 = 30. tIN2 and t2min keep the thickness that was
-                ' passed in.
+                ' t2 = 40 give tef = 30 and t2 = 30. tIN2 and spPunta keep the thickness that
+                ' was passed in.
                 t2 = tef
 
             Case tipoCollegati.PannelloLegno
-                t1min = t1
-                t2min = t2
+                spTesta = t1
+                spPunta = t2
                 tef = lh - t1
                 If tef > t2 Then
                     tef = t2
-                    bug = "il collegamento esce dalla parte opposta"
+                    nota = "il collegamento esce dalla parte opposta"
                 End If
                 t2 = tef
 
@@ -213,7 +213,7 @@ Public Class cls_graffa
         'controllo spessore minimo pezzi di penetrazione
         If tef / 14 < d Then
 
-            If t2min < 14 * d Then
+            If spPunta < 14 * d Then
                 MsgBox("Spessore lato punta minore della lunghezza minima di penetrazione ( " & Format(8 * d, "00") & "mm (8d))")
                 Return False
             Else
@@ -350,8 +350,6 @@ Public Class cls_graffa
     ''' </summary>
     Public Function NumeroEfficace(ang As Single) As numeriEfficaci
         NumeroEfficace.ret = True
-        Dim xf As Single = 1 * Cos(ang * PI / 180)
-        Dim yf As Single = 1 * Sin(ang * PI / 180)
 
         If nf > 1 Then
 
@@ -646,26 +644,27 @@ Public Class cls_graffa
         End Select
 
         'Resistenza laterale efficace Fvarkmin
-        Dim fvarkMinPos As Short = MinOverZero(Fvrk).elemento
+        Dim elementoMin As Short = MinOverZero(Fvrk).elemento
 
         Dim a As Single                                                 '------------- angolo fibra-forza angolo graffa
-        Dim Nef_angolo As Single, Nef_90 As Single, Nef_0 As Single     '---------- numeri efficaci
+        Dim cosRidotto As Single, seno As Single, riduzioneGruppo As Single     '---------- riduzione per i numeri efficaci
 
         'A1
-        If fvarkMinPos = 1 Then
+        If elementoMin = 1 Then
             a = a1    'angoli
             'A2
-        ElseIf fvarkMinPos = 2 Then
+        ElseIf elementoMin = 2 Then
             a = a2
         Else
 
         End If
 
-        ' With nef = 2 * nf this gives Nef_angolo = 2 * Cos(a), and so Nef_0 = 2 cos²a + sin²a. At
-        ' a = 0 that is 2, at a = 60° it is 1.25, and at 90° it is 1. Here a is in radians.
-        Nef_angolo = Cos(a) * nef / nf
-        Nef_90 = Sin(a)                  '  seno ( deve essere minore di 1  ==CONTROLLO per angoli>45° )
-        Nef_0 = Nef_angolo * Cos(a) + Nef_90 * Sin(a)
+        ' With nef = 2 * nf this gives cosRidotto = 2 * Cos(a), and so riduzioneGruppo = 2 cos²a +
+        ' sin²a. At a = 0 that is 2, at a = 60° it is 1.25, and at 90° it is 1. Here a is in
+        ' radians.
+        cosRidotto = Cos(a) * nef / nf
+        seno = Sin(a)                  '  seno ( deve essere minore di 1  ==CONTROLLO per angoli>45° )
+        riduzioneGruppo = cosRidotto * Cos(a) + seno * Sin(a)
 
 
         '************
@@ -764,9 +763,9 @@ Public Class cls_graffa
 
 
         'lunghezza risultante >ancoraggio resistenza assegnata
-        FvrdtotConn = (FconnRd * Nef_0)
-        ' For example FconnRd = 587 and Nef_0 = 2 give 1174 per staple. With nc = 2 and nf = 3 the
-        ' total is 7044.
+        FvrdtotConn = (FconnRd * riduzioneGruppo)
+        ' For example FconnRd = 587 and riduzioneGruppo = 2 give 1174 per staple. With nc = 2 and
+        ' nf = 3 the total is 7044.
         Fvrdtot = FvrdtotConn * nc * nf
 
         If fase_debug Then
