@@ -127,9 +127,9 @@
 
 
         Set(ByVal value As Object)
-            ' value must convert to an integer or CInt throws. Integers outside the enum are not
-            ' rejected here.
-            parametri_classe(CType(CInt(value), classe))
+            ' value must convert to an integer or the conversion throws. Integers outside the enum
+            ' are not rejected here.
+            parametri_classe(value)
         End Set
 
 

@@ -39,8 +39,8 @@ Public Class cls_S
         Get
             indice_Classe = indice_classe_
         End Get
-        Set(ByVal VB As Object)
-            parametri_classe(VB)
+        Set(ByVal value As Object)
+            parametri_classe(value)
         End Set
     End Property
 
